@@ -626,6 +626,7 @@ Partial Public Class AcolDrawings
                     myHeading(3) = mApp.Arrays("heading").szValues(4)
                     myHeading(4) = mApp.Arrays("heading").szValues(5)
 
+                    Me.ACDrawings1.TitleHeadings.Clear()
                     Me.ACDrawings1.TitleHeadings.AddRange(myHeading)
 
 
@@ -643,6 +644,7 @@ Partial Public Class AcolDrawings
                             myNotes(myIndex) = mainArray.szValues(myArrayIndex)
                         Next
                     End If
+                    Me.ACDrawings1.Notes.Clear()
                     Me.ACDrawings1.Notes.AddRange(myNotes)
 
                     .SimplifyDrawingText = mApp.GetLabel("SimplifyDrawing")
