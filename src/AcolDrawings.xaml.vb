@@ -32,7 +32,6 @@ Partial Public Class AcolDrawings
 
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponents()
-        Dim tmp As System.Windows.Controls.ItemCollection
         CommonDialog1Save = New SaveFileDialog
 
         'Initialize Menus
@@ -57,102 +56,96 @@ Partial Public Class AcolDrawings
         mnuSaveAs.Header = "_Save As..."
         mnuSaveAs.IsChecked = False
         mnuSaveAs.IsEnabled = True
-        mnuSaveAs.Visibility = 0
+        mnuSaveAs.Visibility = Visibility.Visible
         mnuPrint.Name = "mnuPrint"
         mnuPrint.Header = "_Print"
         mnuPrint.IsChecked = False
         mnuPrint.IsEnabled = True
-        mnuPrint.Visibility = 0
+        mnuPrint.Visibility = Visibility.Visible
         mnuCopy.Name = "mnuCopy"
         mnuCopy.Header = "_Copy"
         mnuCopy.IsChecked = False
         mnuCopy.IsEnabled = True
-        mnuCopy.Visibility = 0
+        mnuCopy.Visibility = Visibility.Visible
         mnuHelp.Name = "mnuHelp"
         mnuHelp.Header = "_Help"
         mnuHelp.IsChecked = False
         mnuHelp.IsEnabled = True
-        mnuHelp.Visibility = 0
+        mnuHelp.Visibility = Visibility.Visible
         mnuView.Name = "mnuView"
         mnuView.Header = "_View"
         mnuView.IsChecked = False
         mnuView.IsEnabled = True
-        mnuView.Visibility = 0
+        mnuView.Visibility = Visibility.Visible
         _optVw_0.Name = "_optVw_0"
         _optVw_0.Tag = 0
         _optVw_0.Header = "_Unit"
         _optVw_0.IsChecked = False
         _optVw_0.IsEnabled = True
-        _optVw_0.Visibility = 0
+        _optVw_0.Visibility = Visibility.Visible
         _optVw_1.Name = "_optVw_1"
         _optVw_1.Tag = 1
         _optVw_1.Header = "_Front"
         _optVw_1.IsChecked = False
         _optVw_1.IsEnabled = True
-        _optVw_1.Visibility = 0
+        _optVw_1.Visibility = Visibility.Visible
         _optVw_2.Name = "_optVw_2"
         _optVw_2.Tag = 2
         _optVw_2.Header = "_Side"
         _optVw_2.IsChecked = False
         _optVw_2.IsEnabled = True
-        _optVw_2.Visibility = 0
+        _optVw_2.Visibility = Visibility.Visible
         _optVw_3.Name = "_optVw_3"
         _optVw_3.Tag = 3
         _optVw_3.Header = "_Plan"
         _optVw_3.IsChecked = False
         _optVw_3.IsEnabled = True
-        _optVw_3.Visibility = 0
+        _optVw_3.Visibility = Visibility.Visible
         mnuOptions.Name = "mnuOptions"
         mnuOptions.Header = "_Options"
         mnuOptions.IsChecked = False
         mnuOptions.IsEnabled = True
-        mnuOptions.Visibility = 0
+        mnuOptions.Visibility = Visibility.Visible
         _mnuWalkways_0.Name = "_mnuWalkways_0"
         _mnuWalkways_0.Tag = 0
         _mnuWalkways_0.Header = "Draw header walkways"
         _mnuWalkways_0.IsChecked = True
         _mnuWalkways_0.IsEnabled = True
-        _mnuWalkways_0.Visibility = 0
+        _mnuWalkways_0.Visibility = Visibility.Visible
         _mnuWalkways_1.Name = "_mnuWalkways_1"
         _mnuWalkways_1.Tag = 1
         _mnuWalkways_1.Header = "Draw walkways between bays"
         _mnuWalkways_1.IsChecked = True
         _mnuWalkways_1.IsEnabled = True
-        _mnuWalkways_1.Visibility = 0
+        _mnuWalkways_1.Visibility = Visibility.Visible
         _mnuWalkways_2.Name = "_mnuWalkways_2"
         _mnuWalkways_2.Tag = 2
         _mnuWalkways_2.Header = "Draw walkways under fans"
         _mnuWalkways_2.IsChecked = True
         _mnuWalkways_2.IsEnabled = True
-        _mnuWalkways_2.Visibility = 0
+        _mnuWalkways_2.Visibility = Visibility.Visible
         _mnuDrawExchanger.Name = "mnuDrawExchanger"
         _mnuDrawExchanger.Header = "Draw Exchanger Only"
         _mnuDrawExchanger.IsChecked = False
         _mnuDrawExchanger.IsEnabled = True
-        _mnuDrawExchanger.Visibility = 0
+        _mnuDrawExchanger.Visibility = Visibility.Visible
 
-        tmp = Me.mnuView.Items
-        tmp.Add(Me._optVw_0)
-        tmp.Add(Me._optVw_1)
-        tmp.Add(Me._optVw_2)
-        tmp.Add(Me._optVw_3)
-        tmp = Nothing
+        Me.mnuView.Items.Add(Me._optVw_0)
+        Me.mnuView.Items.Add(Me._optVw_1)
+        Me.mnuView.Items.Add(Me._optVw_2)
+        Me.mnuView.Items.Add(Me._optVw_3)
 
-        tmp = Me.mnuOptions.Items
-        tmp.Add(Me._mnuDrawExchanger)
-        tmp.Add(Me._mnuWalkways_0)
-        tmp.Add(Me._mnuWalkways_1)
-        tmp.Add(Me._mnuWalkways_2)
-        tmp = Nothing
+        Me.mnuOptions.Items.Add(Me._mnuDrawExchanger)
+        Me.mnuOptions.Items.Add(Me._mnuWalkways_0)
+        Me.mnuOptions.Items.Add(Me._mnuWalkways_1)
+        Me.mnuOptions.Items.Add(Me._mnuWalkways_2)
 
-        tmp = Me.mnuPopup.Items
-        tmp.Add(Me.mnuSaveAs)
-        tmp.Add(Me.mnuPrint)
-        tmp.Add(Me.mnuCopy)
-        tmp.Add(Me.mnuView)
-        tmp.Add(Me.mnuOptions)
-        tmp.Add(Me.mnuHelp)
-        tmp = Nothing
+        Me.mnuPopup.Items.Add(Me.mnuSaveAs)
+        Me.mnuPopup.Items.Add(Me.mnuPrint)
+        Me.mnuPopup.Items.Add(Me.mnuCopy)
+        Me.mnuPopup.Items.Add(Me.mnuView)
+        Me.mnuPopup.Items.Add(Me.mnuOptions)
+        Me.mnuPopup.Items.Add(Me.mnuHelp)
 
         Return
     End Sub
