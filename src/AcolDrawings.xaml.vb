@@ -402,7 +402,7 @@ Partial Public Class AcolDrawings
                 ' AcolProgMode picks where the sizing values come from. Modes 0, 1 and 4 read
                 ' per-case result arrays at index i. Any other mode reads the single result
                 ' scalars and the input BundPar and BayPar.
-                iStartTubeAcol = CShort(mApp.Scalars("AcolProgMode").ValuePureSI)
+                iStartTubeAcol = mApp.Scalars("AcolProgMode").ValuePureSI
                 ' The array index is OptPathOffset plus OptPathItemNum, using Value rather than
                 ' ValuePureSI. For example, an offset of 1 and an item number of 3 read element 4.
                 ' The sum goes into a Short, so a total above 32767 throws an OverflowException.
@@ -628,7 +628,7 @@ Partial Public Class AcolDrawings
                     If mainArray IsNot Nothing Then
                         Dim myIndex As Integer
                         Dim myArrayIndex As Integer
-                        Dim iSize As Integer = CInt(mainArray.GetSize())
+                        Dim iSize As Integer = mainArray.GetSize()
                         ' At most eight notes are copied, from the 1-based source into slots 0 to
                         ' 7. For example, a size of 10 copies items 1 to 8. A size of 3 leaves
                         ' slots 3 to 7 as Nothing, and those are still appended below.
@@ -708,10 +708,10 @@ Partial Public Class AcolDrawings
     End Property
 
     Public Sub Resize(ByRef wParent As Single, ByRef hParent As Single)
-        Me.Width = CDbl(wParent)
+        Me.Width = wParent
         ' The control is 360 units shorter than the parent. For example, a parent height of 5000
         ' gives 4640.
-        Me.Height = CDbl(hParent - 360)
+        Me.Height = hParent - 360
     End Sub
 
     '   Called by shell to expose the application interface to the control.
@@ -785,7 +785,6 @@ Partial Public Class AcolDrawings
     End Sub
 
     Public Sub mnuSaveAs_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles mnuSaveAs.Click
-        Dim aReturn As Integer
         Dim aACDrawingType As ATVACDrawings.ACDrawings.eDrawingType
         CommonDialog1Save.DefaultExt = "png"
         CommonDialog1Save.Filter = "PNG Files (*.png)|*.png|DXF File (*.dxf)|*.dxf|Bitmap Files (*.bmp)|*.bmp|JPEG Files (*.jpg)|*.jpg|GIF Files (*.gif)|*.gif|TIFF Files (*.tif)|*.tif|Windows Media Photo Files (*.wdp)|*.wdp"
@@ -817,7 +816,7 @@ Partial Public Class AcolDrawings
                 ' Any failure from the delete or the save is shown in a message box instead of
                 ' propagating.
                 File.Delete(CommonDialog1Save.FileName)
-                aReturn = CShort(ACDrawings1.SavePictureAs(aACDrawingType, CommonDialog1Save.FileName))
+                ACDrawings1.SavePictureAs(aACDrawingType, CommonDialog1Save.FileName)
             Catch eX As Exception
                 MessageBox.Show(eX.Message)
             End Try
