@@ -601,13 +601,13 @@ Partial Public Class AcolDrawings
                     End Select
                     Select Case mApp.UomSet
                         Case ATVInterfacesVB.ATVUOM.atvUOMEnglish_In
-                            .OutputUnits = 2
+                            .OutputUnits = ATVACDrawings.ACDrawings.actoUnits.acEnglish_In
                         Case ATVInterfacesVB.ATVUOM.atvUOMEnglish_Ft
-                            .OutputUnits = 1
+                            .OutputUnits = ATVACDrawings.ACDrawings.actoUnits.acEnglish_Ft
                         Case ATVInterfacesVB.ATVUOM.atvUOMMetric
-                            .OutputUnits = 3
+                            .OutputUnits = ATVACDrawings.ACDrawings.actoUnits.acMetric
                         Case Else
-                            .OutputUnits = 1
+                            .OutputUnits = ATVACDrawings.ACDrawings.actoUnits.acEnglish_Ft
                     End Select
 
                     'Title block
@@ -882,10 +882,10 @@ Partial Public Class AcolDrawings
         With Me.ACDrawings1
             If Not _mnuDrawExchanger.IsChecked Then
                 _mnuDrawExchanger.IsChecked = True
-                .DisplayType = CType(2, ATVACDrawings.ACDrawings.eACDisplayType)
+                .DisplayType = ATVACDrawings.ACDrawings.eACDisplayType.acType_ExchangerOnly
             Else
                 _mnuDrawExchanger.IsChecked = False
-                .DisplayType = CType(3, ATVACDrawings.ACDrawings.eACDisplayType)
+                .DisplayType = ATVACDrawings.ACDrawings.eACDisplayType.acType_All
             End If
             .Display()
         End With
