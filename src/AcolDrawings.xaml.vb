@@ -211,7 +211,7 @@ Partial Public Class AcolDrawings
             mnuSaveAs.IsEnabled = False
         End If
 
-        Dim iStartTubeAcol As Short
+        Dim iAcolProgMode As Short
         Dim i As Short
 
         Dim myHeading(5) As String
@@ -402,7 +402,7 @@ Partial Public Class AcolDrawings
                 ' AcolProgMode picks where the sizing values come from. Modes 0, 1 and 4 read
                 ' per-case result arrays at index i. Any other mode reads the single result
                 ' scalars and the input BundPar and BayPar.
-                iStartTubeAcol = mApp.Scalars("AcolProgMode").ValuePureSI
+                iAcolProgMode = mApp.Scalars("AcolProgMode").ValuePureSI
                 ' The array index is OptPathOffset plus OptPathItemNum, using Value rather than
                 ' ValuePureSI. For example, an offset of 1 and an item number of 3 read element 4.
                 ' The sum goes into a Short, so a total above 32767 throws an OverflowException.
@@ -411,7 +411,7 @@ Partial Public Class AcolDrawings
                 With ACDrawings1
                     If mApp.ResultScalars("AngTubeLayout").ValuePureSI > 0 Then .TubeLayoutAngle = mApp.ResultScalars("AngTubeLayout").ValuePureSI
                     .BundleType = mApp.ResultScalars("BundleType").ValuePureSI
-                    If (iStartTubeAcol = 0 Or iStartTubeAcol = 1 Or iStartTubeAcol = 4) Then
+                    If (iAcolProgMode = 0 Or iAcolProgMode = 1 Or iAcolProgMode = 4) Then
                         .TubeLength = mApp.ResultArrays("arTubeLen").ValuesPureSI(i)
                         .NumberOfTubesidePasses = mApp.ResultArrays("arTubePass").ValuesPureSI(i)
                         .TubePerBund = mApp.ResultArrays("arTubesInBundle").ValuesPureSI(i)
@@ -770,11 +770,11 @@ Partial Public Class AcolDrawings
     End Sub
 
     Public Sub mnuHelp_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles mnuHelp.Click
-        Dim sString As String
-        sString = ""
+        Dim sHelpTopic As String
+        sHelpTopic = ""
         ' The help topic comes from Tag. An empty or missing Tag passes an empty string.
-        If Not String.IsNullOrEmpty(Me.Tag) Then sString = Me.Tag
-        mApp.ATVService.DisplayHtmlHelpLink(sString)
+        If Not String.IsNullOrEmpty(Me.Tag) Then sHelpTopic = Me.Tag
+        mApp.ATVService.DisplayHtmlHelpLink(sHelpTopic)
 
     End Sub
 
